@@ -137,6 +137,18 @@ Public Class CTank
     End Sub
 
     ''' <summary>
+    ''' Draws a vertical arrow at column a_X from row a_Y over a_Length rows (negative upwards), a_Width
+    ''' wide, with its head at the end.
+    ''' </summary>
+    Private Sub DrawArrow(ByVal g As Graphics, ByVal a_X As Integer, ByVal a_Y As Integer, ByVal a_Length As Integer, ByVal a_Width As Integer, ByVal a_Brush As Brush)
+        Dim l_End As Integer = a_Y + a_Length
+        Dim l_HeadStart As Integer = l_End - Math.Sign(a_Length) * Math.Min(Math.Abs(a_Length), a_Width \ 2)
+        Dim l_Shaft As Integer = Math.Max(1, a_Width \ 4)
+        g.FillRectangle(a_Brush, a_X - l_Shaft \ 2, Math.Min(a_Y, l_HeadStart), l_Shaft, Math.Abs(l_HeadStart - a_Y))
+        g.FillPolygon(a_Brush, New Point() {New Point(a_X - a_Width \ 2, l_HeadStart), New Point(a_X + a_Width \ 2, l_HeadStart), New Point(a_X, l_End)})
+    End Sub
+
+    ''' <summary>
     ''' This sets the distance value. The distance value is necessary to visualize the level of the
     ''' container.
     ''' </summary>

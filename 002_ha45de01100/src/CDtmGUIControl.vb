@@ -3,7 +3,7 @@ Option Explicit On
 Imports System.Runtime.InteropServices
 Imports IKS.DTM.FDT.Runtime
 
-<Guid(CDtmGUIControl.ClassId), ComVisible(True), ProgId(CDtmGUIControl.ProgIdId), _
+<ComVisible(True), ProgId(CDtmGUIControl.ProgIdId), _
 ComClass(CDtmGUIControl.ClassId, CDtmGUIControl.InterfaceId, CDtmGUIControl.EventsId)> _
 Partial Public Class CDtmGUIControl
 

@@ -6,7 +6,7 @@ Imports DtmMainLib.Utilities
 Imports DtmMainLib.DtmMain
 
 
-<Guid(CDtmMain.ClassId), ComVisible(True), ProgId(CDtmMain.ProgIdId), _
+<ComVisible(True), ProgId(CDtmMain.ProgIdId), _
 ComClass(CDtmMain.ClassId, CDtmMain.InterfaceId, CDtmMain.EventsId)> _
 Public Class CDtmMain
     Inherits CDtmMainPrototypeHART

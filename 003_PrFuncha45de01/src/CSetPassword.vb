@@ -7,7 +7,7 @@ Public Class CSetPassword
 
 #Region " Windows Form Designer generated code "
 
-    Public Sub New(ByVal a_args() As MIDETRA.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As MIDETRA.DTM.PrivateFunctions.IAppEnvironment)
+    Public Sub New(ByVal a_args() As IKS.DTM.PrivateFunctions.IFunctionArgument, ByVal a_env As IKS.DTM.PrivateFunctions.IAppEnvironment)
 
         MyBase.New(a_args, a_env)
 
@@ -82,14 +82,14 @@ Public Class CSetPassword
         ' again.
         m_InvalidPasswordDlgShown = False
 
-        WriteToDevice(New MIDETRA.DTM.PrivateFunctions.IFunctionArgument() {FunctionArguments(0), FunctionArguments(1)})
+        WriteToDevice(New IKS.DTM.PrivateFunctions.IFunctionArgument() {FunctionArguments(0), FunctionArguments(1)})
     End Sub
 
     Private Sub btn_Reset_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Reset.Click
         FunctionArguments(0).Value() = "0"
         FunctionArguments(1).Value() = tbx_Password.Text
 
-        Dim args() As MIDETRA.DTM.PrivateFunctions.IFunctionArgument = {FunctionArguments(0), FunctionArguments(1)}
+        Dim args() As IKS.DTM.PrivateFunctions.IFunctionArgument = {FunctionArguments(0), FunctionArguments(1)}
 
         m_ReadPasswordMode = False
         m_SetPassword = False
@@ -132,7 +132,7 @@ Public Class CSetPassword
         End If
     End Sub
 
-    Private Sub CSetPassword_CommTransactionsFinishedWithError(ByVal a_args As MIDETRA.DTM.PrivateFunctions.ICommunicationItemEventArgs) Handles MyBase.CommTransactionsFinishedWithError
+    Private Sub CSetPassword_CommTransactionsFinishedWithError(ByVal a_args As IKS.DTM.PrivateFunctions.ICommunicationItemEventArgs) Handles MyBase.CommTransactionsFinishedWithError
         ' Response code 2 shows the invalid-password message at most once per button press.
         If a_args.ResponseCode(0) = 2 And Not m_InvalidPasswordDlgShown Then
             AppEnvironment.ShowMessage(Translator.GetEntry("msg_InvalidPassword"), "Information", MessageBoxButtons.OK, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)

@@ -581,20 +581,22 @@ Public Class Axis
     End Function
 
     Private Function DataExtent(ByVal a_Low As Boolean) As Double
-        Dim l_Result As Double = Double.NaN
+        Dim l_Values As New List(Of Double)
         For l_Group As Integer = 0 To 1
             Dim l_List As ChartDataSeriesCollection = Owner.ChartGroups(l_Group).ChartData.SeriesList
             For l_Idx As Integer = 0 To l_List.Count - 1
+                ' A Gantt chart has one row per series, half a row either side of its index.
+                If m_IsX AndAlso Owner.ChartGroups(l_Group).ChartType = Chart2DTypeEnum.Gantt Then l_Values.AddRange({l_Idx - 0.5, l_Idx + 0.5})
                 Dim l_Arrays() As ChartDataArray = If(m_IsX, {l_List(l_Idx).X}, {l_List(l_Idx).Y, l_List(l_Idx).Y1})
                 For Each l_Array As ChartDataArray In l_Arrays
                     For i As Integer = 0 To l_Array.Length - 1
-                        If Double.IsNaN(l_Result) OrElse (a_Low AndAlso l_Array(i) < l_Result) OrElse (Not a_Low AndAlso l_Array(i) > l_Result) Then l_Result = l_Array(i)
+                        l_Values.Add(l_Array(i))
                     Next
                 Next
             Next
         Next
-        If Double.IsNaN(l_Result) Then Return If(a_Low, 0, 1)
-        Return l_Result
+        If l_Values.Count = 0 Then Return If(a_Low, 0, 1)
+        Return If(a_Low, l_Values.Min(), l_Values.Max())
     End Function
 
     ''' <summary>
@@ -658,6 +660,18 @@ Public Class AlarmZonesCollection
         Changed()
         Return l_Zone
     End Function
+
+    Public ReadOnly Property Count As Integer
+        Get
+            Return Items.Count
+        End Get
+    End Property
+
+    Default Public ReadOnly Property Item(ByVal a_Index As Integer) As AlarmZone
+        Get
+            Return Items(a_Index)
+        End Get
+    End Property
 End Class
 
 Public Class PlotArea

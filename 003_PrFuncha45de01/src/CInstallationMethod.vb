@@ -326,8 +326,12 @@ Public Class CInstallationMethod
                 If rbn_PerformUpload.Checked = True And Not (sender Is CJaldetoProgressBar1.BackButton) Then  'If Button NEXT is pressed
                     If Me.AppEnvironment.Communication IsNot Nothing Then
                         Me.SetStatePanelVisible(2)
-                        ' The form stays disabled until SetProgressBarValue reports 100.
+                        ' The form stays disabled, and the progress panel shown, until SetProgressBarValue
+                        ' reports 100.
                         Me.Enabled = False
+                        CenterProgressBarPanel()
+                        pnl_PerformUpload.Visible = True
+                        pnl_PerformUpload.BringToFront()
 
                         Me.AppEnvironment.Communication.readCompleteDeviceAsync(New ProgressDelegate(AddressOf Me.SetProgressBarValue))
                     Else

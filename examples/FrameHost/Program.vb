@@ -181,7 +181,8 @@ Public Module Program
         If a_Device IsNot Nothing Then AddHandler a_Device.CompleteReadFinished, Sub(s, e) l_Extern.UpdateDataToExternalControl()
         Dim l_Gui As CJaldetoAuxPrivateGUI = TryCast(a_Control, CJaldetoAuxPrivateGUI)
         If l_Gui IsNot Nothing AndAlso l_Gui.TranslatorKey <> "" Then a_Title = l_Gui.Translator.GetEntry(l_Gui.TranslatorKey)
-        Using l_Form As New Form With {.Text = a_Title, .ClientSize = a_Control.Size}
+        ' The frame gives the control at least a window of 600 x 420.
+        Using l_Form As New Form With {.Text = a_Title, .ClientSize = New Size(Math.Max(a_Control.Width, 600), Math.Max(a_Control.Height, 420))}
             a_Control.Dock = DockStyle.Fill
             l_Form.Controls.Add(a_Control)
             AddHandler l_Form.FormClosing, Sub(s, e) e.Cancel = Not l_Extern.Close()

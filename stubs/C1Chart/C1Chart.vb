@@ -93,6 +93,40 @@ Public MustInherit Class ChartPart
     End Sub
 End Class
 
+''' <summary>A list of parts of the chart: a change to it repaints the chart.</summary>
+Public MustInherit Class ChartPartList(Of T)
+    Inherits ChartPart
+    Friend ReadOnly Items As New List(Of T)
+
+    Friend Sub New(ByVal a_Owner As C1Chart)
+        MyBase.New(a_Owner)
+    End Sub
+
+    Public Sub Clear()
+        Items.Clear()
+        Changed()
+    End Sub
+
+    Protected Function AddItem(ByVal a_Item As T) As T
+        Items.Add(a_Item)
+        Changed()
+        Return a_Item
+    End Function
+
+    Public ReadOnly Property Count As Integer
+        Get
+            Return Items.Count
+        End Get
+    End Property
+
+    ''' <summary>The item at a position of the list.</summary>
+    Default Public ReadOnly Property Item(ByVal a_Index As Integer) As T
+        Get
+            Return Items(a_Index)
+        End Get
+    End Property
+End Class
+
 #Region "Styles"
 Public Class Rounding
     Public Property LeftTop As Integer
@@ -233,24 +267,17 @@ Public Class ChartDataSeries
 End Class
 
 Public Class ChartDataSeriesCollection
-    Inherits ChartPart
+    Inherits ChartPartList(Of ChartDataSeries)
     Private ReadOnly m_Group As ChartGroup
-    Private ReadOnly m_Items As New List(Of ChartDataSeries)
 
     Friend Sub New(ByVal a_Group As ChartGroup)
         MyBase.New(a_Group.Owner)
         m_Group = a_Group
     End Sub
 
-    Public Sub Clear()
-        m_Items.Clear()
-        Changed()
-    End Sub
-
     Public Sub Add(ByVal a_Series As ChartDataSeries)
         a_Series.Attach(m_Group)
-        m_Items.Add(a_Series)
-        Changed()
+        AddItem(a_Series)
     End Sub
 
     Public Function AddNewSeries() As ChartDataSeries
@@ -258,18 +285,6 @@ Public Class ChartDataSeriesCollection
         Add(l_Series)
         Return l_Series
     End Function
-
-    Default Public ReadOnly Property Item(ByVal a_Index As Integer) As ChartDataSeries
-        Get
-            Return m_Items(a_Index)
-        End Get
-    End Property
-
-    Public ReadOnly Property Count As Integer
-        Get
-            Return m_Items.Count
-        End Get
-    End Property
 End Class
 
 Public Class ChartData
@@ -448,16 +463,10 @@ Public Class ValueLabel
 End Class
 
 Public Class ValueLabelsCollection
-    Inherits ChartPart
-    Private ReadOnly m_Items As New List(Of ValueLabel)
+    Inherits ChartPartList(Of ValueLabel)
 
     Friend Sub New(ByVal a_Owner As C1Chart)
         MyBase.New(a_Owner)
-    End Sub
-
-    Public Sub Clear()
-        m_Items.Clear()
-        Changed()
     End Sub
 
     Public Function Add(ByVal a_Value As Double, ByVal a_Text As String) As ValueLabel
@@ -468,40 +477,18 @@ Public Class ValueLabelsCollection
     End Function
 
     Public Function AddNewLabel() As ValueLabel
-        Dim l_Label As New ValueLabel(Owner)
-        m_Items.Add(l_Label)
-        Changed()
-        Return l_Label
+        Return AddItem(New ValueLabel(Owner))
     End Function
 
     Public Sub RemoveAt(ByVal a_Index As Integer)
-        m_Items.RemoveAt(a_Index)
+        Items.RemoveAt(a_Index)
         Changed()
     End Sub
 
-    Public ReadOnly Property Count As Integer
-        Get
-            Return m_Items.Count
-        End Get
-    End Property
-
-    ''' <summary>The label at a position of the list.</summary>
-    Default Public ReadOnly Property Item(ByVal a_Index As Integer) As ValueLabel
-        Get
-            Return m_Items(a_Index)
-        End Get
-    End Property
-
     ''' <summary>The first label whose numeric value is the one given, or Nothing.</summary>
-    Default Public ReadOnly Property Item(ByVal a_NumericValue As Double) As ValueLabel
+    Default Public Overloads ReadOnly Property Item(ByVal a_NumericValue As Double) As ValueLabel
         Get
-            Return m_Items.Find(Function(l) l.NumericValue = a_NumericValue)
-        End Get
-    End Property
-
-    Friend ReadOnly Property Items As List(Of ValueLabel)
-        Get
-            Return m_Items
+            Return Items.Find(Function(l) l.NumericValue = a_NumericValue)
         End Get
     End Property
 End Class
@@ -642,36 +629,15 @@ Public Class AlarmZone
 End Class
 
 Public Class AlarmZonesCollection
-    Inherits ChartPart
-    Friend ReadOnly Items As New List(Of AlarmZone)
+    Inherits ChartPartList(Of AlarmZone)
 
     Friend Sub New(ByVal a_Owner As C1Chart)
         MyBase.New(a_Owner)
     End Sub
 
-    Public Sub Clear()
-        Items.Clear()
-        Changed()
-    End Sub
-
     Public Function AddNewZone() As AlarmZone
-        Dim l_Zone As New AlarmZone
-        Items.Add(l_Zone)
-        Changed()
-        Return l_Zone
+        Return AddItem(New AlarmZone)
     End Function
-
-    Public ReadOnly Property Count As Integer
-        Get
-            Return Items.Count
-        End Get
-    End Property
-
-    Default Public ReadOnly Property Item(ByVal a_Index As Integer) As AlarmZone
-        Get
-            Return Items(a_Index)
-        End Get
-    End Property
 End Class
 
 Public Class PlotArea
@@ -742,36 +708,15 @@ Public Class Label
 End Class
 
 Public Class LabelsCollection
-    Inherits ChartPart
-    Friend ReadOnly Items As New List(Of Label)
+    Inherits ChartPartList(Of Label)
 
     Friend Sub New(ByVal a_Owner As C1Chart)
         MyBase.New(a_Owner)
     End Sub
 
-    Public Sub Clear()
-        Items.Clear()
-        Changed()
-    End Sub
-
     Public Function AddNewLabel() As Label
-        Dim l_Label As New Label
-        Items.Add(l_Label)
-        Changed()
-        Return l_Label
+        Return AddItem(New Label)
     End Function
-
-    Public ReadOnly Property Count As Integer
-        Get
-            Return Items.Count
-        End Get
-    End Property
-
-    Default Public ReadOnly Property Item(ByVal a_Index As Integer) As Label
-        Get
-            Return Items(a_Index)
-        End Get
-    End Property
 End Class
 
 Public Class ChartLabels

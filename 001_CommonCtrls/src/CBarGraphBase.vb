@@ -38,7 +38,10 @@ Public Class CBarGraphBase
             g.FillRectangle(Brushes.Blue, 0, Math.Min(l_Y, Y0Percent), l_Bmp.Width, Math.Abs(Y0Percent - l_Y))
             g.DrawImage(Image, New Point(0, 0))
         End Using
+        ' The picture of the previous value is released, so a value fed on a timer holds one bitmap.
+        Dim l_Previous As Image = m_Picture.Image
         m_Picture.Image = l_Bmp
+        If l_Previous IsNot Nothing Then l_Previous.Dispose()
         Size = l_Bmp.Size
     End Sub
 End Class

@@ -935,11 +935,11 @@ Public Class C1Chart
                 If l_Label.Appearance = ValueLabelAppearanceEnum.Standard Then Continue For
                 Dim l_F As Single = CSng(l_Axis.Fraction(l_Label.NumericValue))
                 If l_F < 0 OrElse l_F > 1 Then Continue For
-                Using l_Pen As New Pen(l_Label.Color)
+                Using l_Pen As New Pen(l_Label.Color), l_Brush As New SolidBrush(l_Label.Color)
                     If l_Axis Is l_Across Then
                         Dim l_X As Single = a_Plot.Left + l_F * a_Plot.Width
                         If l_Label.GridLine Then g.DrawLine(l_Pen, l_X, a_Plot.Top, l_X, a_Plot.Bottom)
-                        g.FillPolygon(New SolidBrush(l_Label.Color), New PointF() {New PointF(l_X, a_Plot.Bottom), New PointF(l_X - l_Label.MarkerSize, a_Plot.Bottom + l_Label.MarkerSize), New PointF(l_X + l_Label.MarkerSize, a_Plot.Bottom + l_Label.MarkerSize)})
+                        g.FillPolygon(l_Brush, New PointF() {New PointF(l_X, a_Plot.Bottom), New PointF(l_X - l_Label.MarkerSize, a_Plot.Bottom + l_Label.MarkerSize), New PointF(l_X + l_Label.MarkerSize, a_Plot.Bottom + l_Label.MarkerSize)})
                     Else
                         Dim l_Y As Single = a_Plot.Bottom - l_F * a_Plot.Height
                         If l_Label.GridLine Then g.DrawLine(l_Pen, a_Plot.Left, l_Y, a_Plot.Right, l_Y)

@@ -1,6 +1,6 @@
 ' Stand-in for the DTM framework's controls (JALDETO.GUI.Controls).
-Imports System.Globalization
 Imports IKS.DTM.PrivateFunctions
+Imports JALDETO.Conversion
 
 Namespace JALDETO.GUI.Controls
 
@@ -272,15 +272,11 @@ Namespace JALDETO.GUI.Controls
             If m_ControlType = e_ParamType.eFloat Then
                 Dim l_Bounds() As String = m_Range.Split(New String() {".."}, StringSplitOptions.None)
                 Dim l_Number, l_Low, l_High As Double
-                If Not ToNumber(a_Value, l_Number) Then Return False
-                If l_Bounds.Length = 2 AndAlso ToNumber(l_Bounds(0), l_Low) AndAlso ToNumber(l_Bounds(1), l_High) Then Return l_Number >= l_Low AndAlso l_Number <= l_High
+                If Not CUnitConversion.ToNumber(a_Value, l_Number) Then Return False
+                If l_Bounds.Length = 2 AndAlso CUnitConversion.ToNumber(l_Bounds(0), l_Low) AndAlso CUnitConversion.ToNumber(l_Bounds(1), l_High) Then Return l_Number >= l_Low AndAlso l_Number <= l_High
                 Return True
             End If
             Return Array.IndexOf(m_Range.Split(","c), a_Value) >= 0
-        End Function
-
-        Private Shared Function ToNumber(ByVal a_Text As String, ByRef a_Number As Double) As Boolean
-            Return Double.TryParse(a_Text.Replace(","c, "."c), NumberStyles.Float, CultureInfo.InvariantCulture, a_Number)
         End Function
 
         Private Sub ShowValue()
@@ -304,7 +300,7 @@ Namespace JALDETO.GUI.Controls
             If a_Value = m_Value Then Exit Sub
             If m_ControlType = e_ParamType.eFloat Then
                 Dim l_Number As Double
-                If Not ToNumber(a_Value, l_Number) Then a_Value = Nothing
+                If Not CUnitConversion.ToNumber(a_Value, l_Number) Then a_Value = Nothing
             End If
             If a_Value Is Nothing OrElse Not InRange(a_Value) Then
                 ShowValue()

@@ -28,13 +28,18 @@ Namespace JALDETO.Conversion
             If s_Factors.TryGetValue(a_args(1).IntValue, l_New) AndAlso s_Factors.TryGetValue(a_args(2).IntValue, l_Previous) Then
                 For i As Integer = 3 To a_args.Length - 1
                     Dim l_Value As Double
-                    If a_args(i) IsNot Nothing AndAlso Double.TryParse(a_args(i).Value.Replace(","c, "."c), NumberStyles.Float, CultureInfo.InvariantCulture, l_Value) Then
+                    If a_args(i) IsNot Nothing AndAlso ToNumber(a_args(i).Value, l_Value) Then
                         a_args(i).Value = Math.Round(l_Value * l_Previous / l_New, 6).ToString(CultureInfo.InvariantCulture)
                     End If
                 Next
             End If
             a_args(2).Value = a_args(1).Value
         End Sub
+
+        ''' <summary>Reads a device value as a number, with a point or a comma before the decimals.</summary>
+        Friend Shared Function ToNumber(ByVal a_Text As String, ByRef a_Number As Double) As Boolean
+            Return Double.TryParse(a_Text.Replace(","c, "."c), NumberStyles.Float, CultureInfo.InvariantCulture, a_Number)
+        End Function
 
     End Class
 

@@ -174,8 +174,12 @@ Public Class CTrendCurveTests
         m_Trend.SetScrollbarToLastValue()
         ' The window of three index steps ends at the last index, 5.
         Assert.Equal(2.0, m_Trend.Chart.ChartArea.AxisX.VisibleMin, 6)
+        m_Trend.SetPositionCursor(2)
+        Assert.Equal(0.5 * 2 - 0.5 * 1.5, l_ScrollBar.Value, 6)
+        ' Near the end the window stands at the end: the last value stays at the plot's right edge.
         m_Trend.SetPositionCursor(4)
-        Assert.Equal(0.5 * 4 - 0.5 * 1.5, l_ScrollBar.Value, 6)
+        Assert.Equal(1.0, l_ScrollBar.Value)
+        Assert.Equal(5.0, m_Trend.Chart.ChartArea.AxisX.VisibleMax, 6)
         Assert.Equal(7, m_Trend.Chart.ChartArea.AxisX.ValueLabels.Count)
         m_Trend.ResetPositionCursor()
         Assert.Equal(6, m_Trend.Chart.ChartArea.AxisX.ValueLabels.Count)
@@ -266,7 +270,7 @@ Public Class CErrorTrendTests
         Assert.Equal(2 / 3, l_ScrollBar.Scale, 6)
         Assert.Equal(1.0, l_ScrollBar.Step)
         m_Trend.SetPositionCursor(3)
-        Assert.Equal(2.0, l_ScrollBar.Value)
+        Assert.Equal(1.0, l_ScrollBar.Value)
         Assert.Equal(5, m_Trend.Chart1.ChartArea.AxisY.ValueLabels.Count)
         m_Trend.ResetPositionCursor()
         Assert.Equal(4, m_Trend.Chart1.ChartArea.AxisY.ValueLabels.Count)
@@ -392,4 +396,27 @@ Public Class CMicrowaveCharacteristicDisplayTests
         Assert.Equal("X-Axis", l_Display.XAxisText)
         Assert.Equal(1, l_Display.Chart1.ChartGroups(0).ChartData.SeriesList(0).Y.Length)
     End Sub
+
+    <Fact>
+    Public Sub YAxisTextIsDrawnLeftOfTheAxisNumbers()
+        Dim l_Display As New CMicrowaveCharacteristicDisplay()
+        l_Display.YAxisText = ""
+        Assert.Equal(0, InkLeftOfTheNumbers(l_Display.Chart1))
+        l_Display.YAxisText = "Voltage [V]"
+        Assert.True(InkLeftOfTheNumbers(l_Display.Chart1) > 20)
+    End Sub
+
+    ''' <summary>The dark pixels of the chart's first 20 columns, where no axis number reaches.</summary>
+    Private Shared Function InkLeftOfTheNumbers(ByVal a_Chart As C1Chart) As Integer
+        Using l_Bitmap As New Bitmap(a_Chart.Width, a_Chart.Height)
+            a_Chart.DrawToBitmap(l_Bitmap, New Rectangle(Point.Empty, a_Chart.Size))
+            Dim l_Count As Integer = 0
+            For x As Integer = 0 To 19
+                For y As Integer = 0 To l_Bitmap.Height - 1
+                    If l_Bitmap.GetPixel(x, y).GetBrightness() < 0.5 Then l_Count += 1
+                Next
+            Next
+            Return l_Count
+        End Using
+    End Function
 End Class

@@ -379,12 +379,16 @@ Public Class AxisScrollBar
         MyBase.New(a_Owner)
     End Sub
 
-    ''' <summary>Position of the visible window, 0 at the start of the range and 1 at its end.</summary>
+    ''' <summary>
+    ''' Position of the visible window, 0 at the start of the range and 1 at its end; a value beyond
+    ''' either end stands at that end.
+    ''' </summary>
     Public Property Value As Double
         Get
             Return m_Value
         End Get
         Set(ByVal value As Double)
+            value = Math.Max(0, Math.Min(1, value))
             If value <> m_Value Then
                 m_Value = value
                 Changed()
@@ -949,9 +953,16 @@ Public Class C1Chart
         Next
         ' The axis texts and the scroll bars' thumbs.
         g.DrawString(l_Across.Text, Font, Brushes.Black, a_Plot.Left + AlignedOffset(l_Across.Alignment, a_Plot.Width - g.MeasureString(l_Across.Text, Font).Width), a_Plot.Bottom + 16)
-        Using l_Format As New StringFormat(If(l_Upright.VerticalText OrElse l_Upright.Rotation = RotationEnum.Rotate270, StringFormatFlags.DirectionVertical, 0))
-            g.DrawString(l_Upright.Text, Font, Brushes.Black, 2, a_Plot.Top, l_Format)
-        End Using
+        If l_Upright.VerticalText OrElse l_Upright.Rotation = RotationEnum.Rotate270 Then
+            ' Turned to read from bottom to top, left of the axis numbers.
+            Dim l_State As GraphicsState = g.Save()
+            g.TranslateTransform(2, a_Plot.Bottom - AlignedOffset(l_Upright.Alignment, a_Plot.Height - g.MeasureString(l_Upright.Text, Font).Width))
+            g.RotateTransform(-90)
+            g.DrawString(l_Upright.Text, Font, Brushes.Black, 0, 0)
+            g.Restore(l_State)
+        Else
+            g.DrawString(l_Upright.Text, Font, Brushes.Black, 2, a_Plot.Top)
+        End If
         If l_Across.ScrollBar.Visible AndAlso l_Across.ScrollBar.Scale < 1 Then
             Dim l_Start As Single = CSng(a_Plot.Left + l_Across.ScrollBar.Value * (1 - l_Across.ScrollBar.Scale) * a_Plot.Width)
             g.FillRectangle(Brushes.Gray, l_Start, a_Plot.Bottom + 34, CSng(l_Across.ScrollBar.Scale * a_Plot.Width), 6)

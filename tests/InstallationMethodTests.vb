@@ -115,6 +115,44 @@ Public Class InstallationMethodTests
         Assert.Equal("FT-101", m_Env.Device.Values("Tag"))
     End Sub
 
+    <Fact>
+    Public Sub OfflineAMeasuringTypeChangeReachesTheUnitAndTheFinishHandsThatUnitOn()
+        PressNext()
+        Offline()
+        PressNext(2)
+        UserSets(m_Wizard.cpc_MeterType, "5")
+        UserSets(m_Wizard.cpc_MeasuringType, "2")
+        ' Measuring type 2 sets PV 2, and PV 2 binds the unit to the norm volume flow unit.
+        Assert.Same(m_Args(13), m_Wizard.cpc_Unit.FuncArg)
+        Assert.Equal({m_Args(14).Value, "Nm3/h"}, {m_Wizard.cpc_Unit.Edit, m_Wizard.cpc_Unit.Proc})
+        PressNext(5)
+        Assert.Equal(1, m_HandedBack)
+        Assert.Equal({"2", "121", "19"}, {m_Args(5).Value, m_Args(13).Value, m_Args(11).Value})
+    End Sub
+
+    <Fact>
+    Public Sub AnUploadAppliesTheRulesOfTheDevicesMeterType()
+        m_Env.Device.Values("MeterType") = "5"
+        PressNext(2)
+        Assert.Equal("5", m_Wizard.cpc_MeterType.Value)
+        Assert.Equal({True, False}, {m_Wizard.cpc_PV.Locked, m_Wizard.cpc_SV.Locked})
+        Assert.Equal({"1,2,3", "8,10,11,12"}, {m_Wizard.cpc_MeasuringType.Range, m_Wizard.cpc_TV.Range})
+        Assert.Equal("kg/h", m_Wizard.cpc_Unit.Proc)
+    End Sub
+
+    <Fact>
+    Public Sub ValidatingEveryChildOnCloseChangesNoArgument()
+        Dim l_Before() As String = m_Args.Select(Function(a) a.Value).ToArray()
+        Using l_Form As New Form
+            l_Form.Controls.Add(m_Wizard)
+            l_Form.Show()
+            ' Mono's close validates every child control, the hidden text boxes of choices too.
+            l_Form.ValidateChildren()
+        End Using
+        Assert.Equal(l_Before, m_Args.Select(Function(a) a.Value).ToArray())
+        Assert.Equal({"1", "1", "19"}, {m_Wizard.cpc_MeterType.Value, m_Wizard.cpc_FluidType.Value, m_Wizard.cpc_Unit.Value})
+    End Sub
+
     <Theory>
     <InlineData("1", "1,2,3", "1", True, True, "10,12", "1,3", "1")>
     <InlineData("2", "1", "1", True, True, "10,11,12", "1,3", "1")>
@@ -148,7 +186,8 @@ Public Class InstallationMethodTests
         UserSets(m_Wizard.cpc_MeasuringType, "3")
         Assert.Equal({"3,4", "7,9", "3", "7"}, {m_Wizard.cpc_PV.Range, m_Wizard.cpc_SV.Range, m_Wizard.cpc_PV.Value, m_Wizard.cpc_SV.Value})
         m_Wizard.cpc_MeterType.IntValue = 5
-        UserSets(m_Wizard.cpc_MeasuringType, "4")
+        ' Meter type 5 offers no Power: set from code, as an upload does, the rules still run.
+        m_Wizard.cpc_MeasuringType.IntValue = 4
         Assert.Equal({"4", "8,9", "4", "9"}, {m_Wizard.cpc_PV.Range, m_Wizard.cpc_SV.Range, m_Wizard.cpc_PV.Value, m_Wizard.cpc_SV.Value})
     End Sub
 

@@ -100,7 +100,10 @@ Namespace JALDETO.GUI.Controls
         Private m_Splitter1Pos As Integer = 31
         Private m_Splitter2Pos As Integer = 14
 
-        ''' <summary>Raised when the user changes the value, never when code sets it.</summary>
+        ''' <summary>
+        ''' Raised once each time the value changes: by the user's entry, by Value or IntValue set from
+        ''' code, or by a FuncArg that brings another value.
+        ''' </summary>
         Public Event DataChangedByUser(ByVal Sender As CParameterControl)
 
         Public Property AppEnv As IAppEnvironment
@@ -232,8 +235,11 @@ Namespace JALDETO.GUI.Controls
                 Return m_Value
             End Get
             Set(ByVal value As String)
-                m_Value = If(value, "")
+                value = If(value, "")
+                Dim l_Changed As Boolean = value <> m_Value
+                m_Value = value
                 ShowValue()
+                If l_Changed Then RaiseEvent DataChangedByUser(Me)
             End Set
         End Property
 
@@ -307,15 +313,15 @@ Namespace JALDETO.GUI.Controls
                 Exit Sub
             End If
             Value = a_Value
-            RaiseEvent DataChangedByUser(Me)
         End Sub
 
         Private Sub ComboBox_SelectionChangeCommitted(ByVal sender As Object, ByVal e As EventArgs)
             If m_ComboBox.SelectedIndex >= 0 Then TakeUserValue(m_ChoiceValues(m_ComboBox.SelectedIndex))
         End Sub
 
+        ''' <summary>Only the field that the control type shows takes the user's entry.</summary>
         Private Sub TextBox_Validated(ByVal sender As Object, ByVal e As EventArgs)
-            If Not m_TextBox.ReadOnly Then TakeUserValue(m_TextBox.Text)
+            If Not m_TextBox.ReadOnly AndAlso m_ControlType <> e_ParamType.eEnumeration Then TakeUserValue(m_TextBox.Text)
         End Sub
 
         Protected Overrides Sub OnResize(ByVal e As EventArgs)

@@ -131,6 +131,26 @@ Public Class InstallationMethodTests
     End Sub
 
     <Fact>
+    Public Sub OfflineFinishHandsTheUnitOnUnderThePvThatBoundIt()
+        PressNext()
+        Offline()
+        PressNext(2)
+        m_Args(54).Value = "5"
+        UserSets(m_Wizard.cpc_MeterType, "3")
+        UserSets(m_Wizard.cpc_MeasuringType, "3")
+        UserSets(m_Wizard.cpc_MeasuringType, "1")
+        UserSets(m_Wizard.cpc_PV, "4")
+        ' The ranges follow the power rate limits that PV 4 chose, not the volume flow ones.
+        UserSets(m_Wizard.cpc_FullScale, "300")
+        Assert.Equal("5..300", m_Wizard.cpc_MinValue.Range)
+        UserSets(m_Wizard.cpc_MinValue, "10")
+        Assert.Equal("10..800", m_Wizard.cpc_FullScale.Range)
+        UserSets(m_Wizard.cpc_Unit, "128")
+        PressNext(5)
+        Assert.Equal({"1", "19", "128"}, {m_Args(5).Value, m_Args(11).Value, m_Args(17).Value})
+    End Sub
+
+    <Fact>
     Public Sub AnUploadAppliesTheRulesOfTheDevicesMeterType()
         m_Env.Device.Values("MeterType") = "5"
         PressNext(2)

@@ -265,9 +265,9 @@ Public Class CInstallationMethod
         Me.FunctionArguments(OFFSET_MEASURING_TYPE_2).Value = cpc_MeasuringType.Value
         Me.FunctionArguments(OFFSET_UPPER_RANGE_VALUE).Value = cpc_FullScale.Value
         Me.FunctionArguments(OFFSET_LOWER_RANGE_VALUE).Value = cpc_MinValue.Value
-        ' Only the unit argument matching the measuring type is updated. Any value outside 1–4
+        ' Only the unit argument that PV bound the unit control to is updated. Any PV outside 1–4
         ' leaves all four unchanged.
-        Select Case cpc_MeasuringType.IntValue
+        Select Case cpc_PV.IntValue
             Case 1 : Me.FunctionArguments(OFFSET_VOLUME_FLOW_UNIT).Value = cpc_Unit.Value
             Case 2 : Me.FunctionArguments(OFFSET_NORM_VOLUME_FLOW_UNIT).Value = cpc_Unit.Value
             Case 3 : Me.FunctionArguments(OFFSET_MASS_FLOW_UNIT).Value = cpc_Unit.Value
@@ -660,10 +660,10 @@ Public Class CInstallationMethod
             cpc_MinValue.Value = Me.FunctionArguments(OFFSET_LOWER_RANGE_VALUE).Value
         ElseIf Sender Is cpc_FullScale Then
             ' A new full scale becomes the upper bound for the lower range value. For example, LSL
-            ' "0" and full scale "150,5" give "0..150.5". Limits are chosen by measuring type
-            ' here, and by PV in the PV and unit handlers.
+            ' "0" and full scale "150,5" give "0..150.5". Limits are chosen by PV, as in the PV
+            ' and unit handlers.
             Dim l_strNewRange As String = ""
-            Select Case cpc_MeasuringType.IntValue
+            Select Case cpc_PV.IntValue
                 Case 1 : l_strNewRange = (Me.FunctionArguments(OFFSET_VOLUME_FLOW_LSL).Value.Replace(","c, "."c) & ".." & Me.cpc_FullScale.Value.Replace(","c, "."c))
                 Case 2 : l_strNewRange = (Me.FunctionArguments(OFFSET_NORM_VOLUME_FLOW_LSL).Value.Replace(","c, "."c) & ".." & Me.cpc_FullScale.Value.Replace(","c, "."c))
                 Case 3 : l_strNewRange = (Me.FunctionArguments(OFFSET_MASS_FLOW_LSL).Value.Replace(","c, "."c) & ".." & Me.cpc_FullScale.Value.Replace(","c, "."c))
@@ -673,7 +673,7 @@ Public Class CInstallationMethod
         ElseIf Sender Is cpc_MinValue Then
             ' A new lower value becomes the lower bound for the full scale.
             Dim l_strNewRange As String = ""
-            Select Case cpc_MeasuringType.IntValue
+            Select Case cpc_PV.IntValue
                 Case 1 : l_strNewRange = (cpc_MinValue.Value.Replace(","c, "."c) & ".." & Me.FunctionArguments(OFFSET_VOLUME_FLOW_USL).Value.Replace(","c, "."c))
                 Case 2 : l_strNewRange = (cpc_MinValue.Value.Replace(","c, "."c) & ".." & Me.FunctionArguments(OFFSET_NORM_VOLUME_FLOW_USL).Value.Replace(","c, "."c))
                 Case 3 : l_strNewRange = (cpc_MinValue.Value.Replace(","c, "."c) & ".." & Me.FunctionArguments(OFFSET_MASS_FLOW_USL).Value.Replace(","c, "."c))

@@ -186,6 +186,28 @@ Public Class CTrendCurveTests
     End Sub
 
     <Fact>
+    Public Sub AWindowAsWideAsAllValuesShowsThemAll()
+        AddValues(4)
+        m_Trend.NoOfVisibleValues = 3
+        m_Trend.SetPositionCursor(2)
+        ' Four values span three index steps: the window of three already shows them all.
+        Dim l_AxisX As Axis = m_Trend.Chart.ChartArea.AxisX
+        Assert.Equal({1.0, 1.0}, {l_AxisX.ScrollBar.Scale, l_AxisX.ScrollBar.Step})
+        Assert.Equal({0.0, 3.0}, {l_AxisX.VisibleMin, l_AxisX.VisibleMax})
+        AddValues(4)
+        ' Zoomed out past the values again, the window shows all of them.
+        m_Trend.NoOfVisibleValues = 10
+        Assert.Equal({0.0, 7.0}, {l_AxisX.VisibleMin, l_AxisX.VisibleMax})
+    End Sub
+
+    <Fact>
+    Public Sub TheDesignersConstructorMakesAControlWithoutTrends()
+        Dim l_Trend As New CTrendCurve()
+        l_Trend.AddValues(New Date(2026, 1, 1), New Double() {})
+        Assert.Equal(1, l_Trend.Count)
+    End Sub
+
+    <Fact>
     Public Sub DisplayOptionsReachTheChart()
         Dim l_Series As ChartDataSeries = m_Trend.Chart.ChartGroups(0).ChartData.SeriesList(1)
         m_Trend.ShowDot = True
@@ -263,6 +285,16 @@ Public Class CErrorTrendTests
     End Sub
 
     <Fact>
+    Public Sub AWindowAsWideAsAllSlotsShowsThemAllAndTheCursorStaysOnTheAxis()
+        m_Trend.NoOfVisibleValues = 2
+        AddSlots(True, False, True)
+        m_Trend.SetPositionCursor(2)
+        Dim l_AxisY As Axis = m_Trend.Chart1.ChartArea.AxisY
+        Assert.Equal({1.0, 1.0}, {l_AxisY.ScrollBar.Scale, l_AxisY.ScrollBar.Step})
+        Assert.Equal({0.0, 3.0}, {l_AxisY.VisibleMin, l_AxisY.VisibleMax})
+    End Sub
+
+    <Fact>
     Public Sub CursorWindowAndClear()
         AddSlots(False, True, False, True)
         m_Trend.NoOfVisibleValues = 2
@@ -332,6 +364,20 @@ Public Class CSpectrumDisplayTests
         Assert.Equal(50.0, Chart.ChartArea.PlotArea.AlarmZones(2).NearExtent)
         Assert.Equal("Maximum peak = 60", Chart.ChartLabels.LabelsCollection(1).TooltipText)
         Assert.Equal("Corrected peak = 60", Chart.ChartLabels.LabelsCollection(2).TooltipText)
+    End Sub
+
+    <Fact>
+    Public Sub AZoomedYAxisLeavesTheXAxisFollowingTheModeAndTheData()
+        m_Display.DrawSpectrum(Data())
+        Chart.ChartArea.AxisY.ScrollBar.Scale = 0.5
+        m_Display.XAxisOption = CSpectrumDisplay.SpectrumXAxisOptions.SpectrumLines
+        ' 1 m of pipe is line 101.6, and the axis ends 10 % past it.
+        Assert.Equal(111.8, Chart.ChartArea.AxisX.ScrollBar.Max, 1)
+        Dim l_Data As CSpectrumDisplay.TSpectrumData = Data()
+        l_Data.PipeHeight = 0.5
+        m_Display.DrawSpectrum(l_Data)
+        Assert.Equal(55.9, Chart.ChartArea.AxisX.ScrollBar.Max, 1)
+        Assert.Equal(0.5, Chart.ChartArea.AxisY.ScrollBar.Scale)
     End Sub
 
     Private Function TooltipOfPoint(ByVal a_Index As Integer) As String

@@ -400,12 +400,15 @@ Public Class CErrorTrend
     Private Sub SetScale()
 
         If m_NoOfValuesVisible > -1 Then
-            If Count > m_NoOfValuesVisible Then
+            If Count > m_NoOfValuesVisible + 1 Then
                 ' Scale is the visible fraction of the time axis and Step is the scroll value per
                 ' time slot. Example: Count 50 with 20 visible gives Scale 20/49 and Step 1/29.
-                ' While Count is not above the visible number, both keep their previous values.
+                ' Up to one slot more than the visible number, all slots are shown.
                 Chart1.ChartArea.AxisY.ScrollBar.Scale = 1 / ((Count) - 1) * m_NoOfValuesVisible
                 Chart1.ChartArea.AxisY.ScrollBar.Step = 1 / (Count - m_NoOfValuesVisible - 1)
+            Else
+                Chart1.ChartArea.AxisY.ScrollBar.Scale = 1
+                Chart1.ChartArea.AxisY.ScrollBar.Step = 1
             End If
         Else
             ' Any negative visible count shows all slots.

@@ -245,13 +245,15 @@ Public Class CSpectrumDisplay
         Next
 
         ' A scale of 1 means the Y axis is not zoomed, so both axes may be rescaled freely.
-        ' Otherwise only Y is touched, and only when data would exceed the current Max.
+        ' Otherwise X follows the axis mode and data, and Y is touched only when data would
+        ' exceed the current Max.
         If Chart1.ChartArea.AxisY.ScrollBar.Scale = 1 Then
             'No zoom is applied --> ScaleXAxis() and ScaleYAxis() are called in order to apply a new scale
             ScaleXAxis()
             ScaleYAxis()
         Else
             'A manual scale is applied
+            ScaleXAxis()
             'If the actual max-value of the series-data is greater than the visible values, the y-axis is scaled by the ScaleYAxis()-Function and then scaled back to the actual scale
             If GetMaxY() > Chart1.ChartArea.AxisY.ScrollBar.Max Then
                 ' This keeps the same data window while Max grows. For example, Max=100, Scale=0.5
@@ -507,6 +509,8 @@ Public Class CSpectrumDisplay
                             New Point(a_size - 1, 0), _
                             New Point(a_size / 2, a_size - 1)}
         grGraphics.FillPolygon(SolidBrush, pts)
+        grGraphics.Dispose()
+        SolidBrush.Dispose()
         Return mySpectrumLineBMP
     End Function
     Private Function GetTriangleEast(ByVal a_color As Color, ByVal a_size As Integer) As Image
@@ -518,6 +522,8 @@ Public Class CSpectrumDisplay
                             New Point(a_size - 1, a_size / 2), _
                             New Point(0, a_size - 1)}
         grGraphics.FillPolygon(SolidBrush, pts)
+        grGraphics.Dispose()
+        SolidBrush.Dispose()
         Return mySpectrumLineBMP
     End Function
 
@@ -785,7 +791,7 @@ Public Class CSpectrumDisplay
                 e.TooltipText += alarmZonePlausWindowDistanceString
             End If
 
-            e.TooltipText.Remove(e.TooltipText.LastIndexOf(Environment.NewLine))
+            If e.TooltipText.EndsWith(Environment.NewLine) Then e.TooltipText = e.TooltipText.Remove(e.TooltipText.LastIndexOf(Environment.NewLine))
 
         End If
     End Sub

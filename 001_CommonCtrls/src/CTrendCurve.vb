@@ -37,7 +37,7 @@ Public Class CTrendCurve
     ''' Informations for the trends to be displayed.
     ''' </summary>
     ''' <remarks></remarks>
-    Private m_Trends() As TrendInfo = Nothing
+    Private m_Trends() As TrendInfo = New TrendInfo() {}
 
     ''' <summary>
     ''' C1Charts internal Series that have the trend values.
@@ -205,9 +205,8 @@ Public Class CTrendCurve
         'Set the y-axis to show the units. This must be done before the axis size is calculated.
         Chart1.ChartArea.AxisY.VerticalText = True
         Chart1.ChartArea.AxisY.Alignment = StringAlignment.Far
-        ' Clear puts this placeholder back; YAxisText has to be set again to show the configured
-        ' text.
-        Chart1.ChartArea.AxisY.Text = "[UNIT]"
+        ' Clear shows the configured text again, with the unit.
+        YAxisText = m_YAxisText
 
         'Set the scale of the y-axis based on a fixed minimum and calculable maximum.
         Chart1.ChartArea.AxisY.Min = Y_AXIS_MIN_DEFAULT
@@ -233,7 +232,7 @@ Public Class CTrendCurve
             m_ChartSeries(i).SymbolStyle.Color = m_Trends(i).Color
             m_ChartSeries(i).X.Add(Count)
             ' Placeholder point at index 0 that the first AddValues overwrites. Until then
-            ' AutoScale sees it and sets the axis minimum to it.
+            ' AutoScale leaves the axis as it is.
             m_ChartSeries(i).Y.Add(-1000000)
         Next i
 
@@ -299,15 +298,16 @@ Public Class CTrendCurve
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub SetScale()
-        ' -1 or below shows all values; 0 or more sets a window once Count exceeds it. When Count
-        ' does not exceed it, nothing changes here and the previous Scale and Step remain.
+        ' -1 or below shows all values; 0 or more sets a window once the Count - 1 index steps
+        ' exceed it. Until then the window shows all values.
         If m_NoOfValuesVisible > -1 Then
-            If Count > m_NoOfValuesVisible Then
-                ' Count 41 and 20 visible: Scale = 20 / 40 = 0.5 and Step = 1 / 20 = 0.05. At
-                ' Count = visible + 1 the Step divisor is 0, and 1 / 0 evaluates to Double
-                ' infinity.
+            If Count > m_NoOfValuesVisible + 1 Then
+                ' Count 41 and 20 visible: Scale = 20 / 40 = 0.5 and Step = 1 / 20 = 0.05.
                 Chart1.ChartArea.AxisX.ScrollBar.Scale = (1 / (Count - 1)) * m_NoOfValuesVisible
                 Chart1.ChartArea.AxisX.ScrollBar.Step = (1 / (Count - m_NoOfValuesVisible - 1))
+            Else
+                Chart1.ChartArea.AxisX.ScrollBar.Scale = 1
+                Chart1.ChartArea.AxisX.ScrollBar.Step = 1
             End If
         Else
             Chart1.ChartArea.AxisX.ScrollBar.Scale = 1
@@ -389,13 +389,14 @@ Public Class CTrendCurve
     ''' <param name="a_Names">array with the new Labels</param>
     ''' <remarks></remarks>
     Public Sub SetTrendNames(ByVal a_Names() As String)
-        ' Names map to series by position. Units come from m_Trends, not UnitText, and m_Trends
-        ' keeps the old names, so a later UnitText set or Clear rebuilds labels from those.
+        ' Names map to series by position. Units come from m_Trends, not UnitText. m_Trends takes
+        ' the new names, so a later UnitText set or Clear keeps them.
         If a_Names.Length <> m_ChartSeries.Length Then
             Throw New ArgumentException("Invalid number of texts passed to SetTrendNames.")
         End If
 
         For i As Integer = 0 To a_Names.Length - 1
+            m_Trends(i).Name = a_Names(i)
             m_ChartSeries(i).Label = a_Names(i) + " [" + m_Trends(i).Unit + "]"
         Next i
     End Sub
@@ -418,6 +419,8 @@ Public Class CTrendCurve
         ' Max 16.5; values -3 to 5 give Min -3 and Max 5.5; all values at or below 0 give Max 0.
         Dim MaxY As Double = 0.0
         Dim MinY As Double = 0.0
+        ' Before the first AddValues the series hold only the placeholder point.
+        If Count = 0 Then Exit Sub
 
         ' Loop through all series
         For Each series As C1.Win.C1Chart.ChartDataSeries In m_ChartSeries
@@ -496,8 +499,7 @@ Public Class CTrendCurve
         End Get
         Set(ByVal a_NumberOfValues As Integer)
             m_NoOfValuesVisible = a_NumberOfValues
-            ' Reapplies the scroll window at once; see SetScale for when Scale and Step keep their
-            ' old values.
+            ' Reapplies the scroll window at once; see SetScale.
             SetScale()
         End Set
     End Property
@@ -644,8 +646,8 @@ Public Class CTrendCurve
         End Get
         Set(ByVal a_unittext As String)
             m_UnitText = a_unittext
-            ' Replaces every per-trend unit with this one and restores the names from m_Trends,
-            ' undoing SetTrendNames. The y-axis text is not touched.
+            ' Replaces every per-trend unit with this one, keeping the names from m_Trends. The
+            ' y-axis text is not touched.
             For i As Integer = 0 To m_Trends.Length - 1
                 ' rename all series
                 m_ChartSeries(i).Label = m_Trends(i).Name + " [" + UnitText + "]"

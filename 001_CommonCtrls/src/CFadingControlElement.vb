@@ -23,8 +23,8 @@ Public Class CFadingControlElement
 
     Private m_Control As UserControl
     ''' <summary>
-    ''' Holds the locations of the hosted control's children, in enumeration order. AddControl grows
-    ''' this by one entry per child, and pnl_Ctrl_LocationChanged restores the locations by index,
+    ''' Holds the locations of the hosted control's children, in enumeration order. AddControl fills
+    ''' this anew with one entry per child, and pnl_Ctrl_LocationChanged restores the locations by index,
     ''' so the child count and order must stay unchanged.
     ''' </summary>
     Private m_ControlPositions() As Point = New Point() {}
@@ -188,10 +188,14 @@ Public Class CFadingControlElement
     Private Function GetControlLayout(ByVal a_Width As Integer, ByVal a_Height As Integer, ByVal a_BackColor As Color, ByVal a_HeadAreaColor As Color) As Bitmap
         Dim l_Bmp As New Bitmap(a_Width, a_Height)
         Dim l_Grafik As Graphics = Graphics.FromImage(l_Bmp)
-        l_Grafik.FillRegion(New SolidBrush(a_BackColor), New Region(New Rectangle(0, 0, l_Bmp.Width, l_Bmp.Height)))
+        Using l_Brush As New SolidBrush(a_BackColor), l_Region As New Region(New Rectangle(0, 0, l_Bmp.Width, l_Bmp.Height))
+            l_Grafik.FillRegion(l_Brush, l_Region)
+        End Using
         ' Header band, 35 px high, under the title label and the button. It is filled after the
         ' background so it covers it.
-        l_Grafik.FillRegion(New SolidBrush(a_HeadAreaColor), New Region(New Rectangle(0, 0, Width, 35)))
+        Using l_Brush As New SolidBrush(a_HeadAreaColor), l_Region As New Region(New Rectangle(0, 0, Width, 35))
+            l_Grafik.FillRegion(l_Brush, l_Region)
+        End Using
 
         Dim i As Integer
         'Linken und rechten Rand zeichnen
@@ -217,6 +221,7 @@ Public Class CFadingControlElement
         l_Grafik.DrawImage(m_BottomLeftCorner, New Point(0, Height - m_BottomLeftCorner.Height))
         l_Grafik.DrawImage(m_BottomRightCorner, New Point(Width - m_BottomRightCorner.Width, Height - m_BottomRightCorner.Height))
         l_Grafik.DrawImage(m_TopRightCorner, New Point(Width - m_TopRightCorner.Width, 0))
+        l_Grafik.Dispose()
 
         Return l_Bmp
     End Function
@@ -232,6 +237,8 @@ Public Class CFadingControlElement
             ' Draws straight onto the control's surface rather than the paint event's Graphics.
             Dim l_Graphics As Graphics = CreateGraphics()
             l_Graphics.DrawImage(l_Bmp, New Point(0, 0))
+            l_Graphics.Dispose()
+            l_Bmp.Dispose()
 
             If m_Expanded Then
                 ' When open, the button shows the fold arrow; when folded, the open arrow.
@@ -283,7 +290,9 @@ Public Class CFadingControlElement
     ''' height to m_Height whenever a control is hosted. Child locations are read before docking.
     ''' </summary>
     Public Sub AddControl(ByVal a_Control As UserControl)
+        If m_Control IsNot Nothing Then pnl_Ctrl.Controls.Remove(m_Control)
         m_Control = a_Control
+        m_ControlPositions = New Point() {}
         Dim l_Ctrl As Control
         For Each l_Ctrl In m_Control.Controls
             ReDim Preserve m_ControlPositions(m_ControlPositions.Length)

@@ -9,6 +9,7 @@ Partial Class CSimPipe
             If disposing AndAlso components IsNot Nothing Then
                 components.Dispose()
             End If
+            If disposing Then m_AnimationTimer.Dispose()
         Finally
             MyBase.Dispose(disposing)
         End Try

@@ -132,6 +132,7 @@ Public Class CTank
             DrawArrow(g, 177, m_Height100PercentDistance + ARROW_OFFSET, l_Y - m_Height100PercentDistance - ARROW_OFFSET, 20, Brushes.White)
         End If
 
+        g.Dispose()
         'repaint control
         Me.Refresh()
     End Sub

@@ -161,6 +161,17 @@ Public Class InstallationMethodTests
     End Sub
 
     <Fact>
+    Public Sub AnUploadBindsTheUnitToTheDevicesPvEachTime()
+        m_Env.Device.Values("PVTransVar") = "4"
+        PressNext(2)
+        Assert.Same(m_Args(17), m_Wizard.cpc_Unit.FuncArg)
+        CallHidden(Bar.BackButton, "OnClick", EventArgs.Empty)
+        PressNext()
+        Assert.Equal("4", m_Wizard.cpc_PV.Value)
+        Assert.Same(m_Args(17), m_Wizard.cpc_Unit.FuncArg)
+    End Sub
+
+    <Fact>
     Public Sub ValidatingEveryChildOnCloseChangesNoArgument()
         Dim l_Before() As String = m_Args.Select(Function(a) a.Value).ToArray()
         Using l_Form As New Form

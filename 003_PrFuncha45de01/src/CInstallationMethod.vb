@@ -708,7 +708,8 @@ Public Class CInstallationMethod
 
     ''' <summary>
     ''' After an external data update, every control is rebound so it shows the new argument values.
-    ''' The unit control follows the measuring type, so a type outside 1–4 keeps its old binding.
+    ''' The unit control follows the PV, as in the PV handler, so a PV outside 1–4 keeps its old
+    ''' binding.
     ''' </summary>
     Private Sub CInstallationMethod_UpdateDataToExternalControlFinished() Handles Me.UpdateDataToExternalControlFinished
         Me.cpc_FullScale.FuncArg() = Me.FunctionArguments(OFFSET_UPPER_RANGE_VALUE)
@@ -717,7 +718,7 @@ Public Class CInstallationMethod
         Me.cpc_FluidType.FuncArg() = Me.FunctionArguments(OFFSET_FLUID_TYPE)
         Me.cpc_TAG.FuncArg() = Me.FunctionArguments(OFFSET_TAG)
         Me.cpc_MeasuringType.FuncArg() = Me.FunctionArguments(OFFSET_MEASURING_TYPE)
-        Select Case Me.cpc_MeasuringType.IntValue
+        Select Case Me.FunctionArguments(OFFSET_PV_TRANS_VAR).IntValue
             Case 1
                 Me.cpc_Unit.FuncArg() = Me.FunctionArguments(OFFSET_VOLUME_FLOW_UNIT)
                 Me.cpc_Unit.Edit = Me.FunctionArguments(OFFSET_VOLUME_FLOW_UNIT_TABLE).Value

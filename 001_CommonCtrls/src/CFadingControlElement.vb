@@ -24,8 +24,8 @@ Public Class CFadingControlElement
     Private m_Control As UserControl
     ''' <summary>
     ''' Holds the locations of the hosted control's children, in enumeration order. AddControl fills
-    ''' this anew with one entry per child, and pnl_Ctrl_LocationChanged restores the locations by index,
-    ''' so the child count and order must stay unchanged.
+    ''' this anew with one entry per child, and pnl_Ctrl_LocationChanged restores the locations by
+    ''' index, so the child count and order must stay unchanged.
     ''' </summary>
     Private m_ControlPositions() As Point = New Point() {}
 #End Region

@@ -89,13 +89,11 @@ Public Class CSetPassword
         FunctionArguments(0).Value() = "0"
         FunctionArguments(1).Value() = tbx_Password.Text
 
-        Dim args() As IKS.DTM.PrivateFunctions.IFunctionArgument = {FunctionArguments(0), FunctionArguments(1)}
-
         m_ReadPasswordMode = False
         m_SetPassword = False
         m_InvalidPasswordDlgShown = False
 
-        WriteToDevice(args)
+        WriteToDevice(New IKS.DTM.PrivateFunctions.IFunctionArgument() {FunctionArguments(0), FunctionArguments(1)})
     End Sub
 
 

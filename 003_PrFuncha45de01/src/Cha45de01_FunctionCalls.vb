@@ -96,12 +96,12 @@ Public Class Cha45de01_FunctionCalls
 
 	Public Shared Function CheckDeviceVersion(ByVal a_args() As IFunctionArgument, ByVal a_env As IAppEnvironment) As Boolean
 		Try
-			' The range arrives as "low..high", e.g. "3..7", which gives v1 = 3 and v3 = 7.
-			' Both bounds are inclusive. A missing bound or a non-numeric bound throws, which
-			' goes to the Catch.
-			Dim v1 As Integer = Integer.Parse(a_args(1).Value.Replace("..", "|").Split(CType("|", Char))(0))
-			Dim v3 As Integer = Integer.Parse(a_args(1).Value.Replace("..", "|").Split(CType("|", Char))(1))
-			If (a_args(0).IntValue < v1) Or (a_args(0).IntValue > v3) Then
+			' The range arrives as "low..high", e.g. "3..7", which gives minVersion = 3 and
+			' maxVersion = 7. Both bounds are inclusive. A missing bound or a non-numeric bound
+			' throws, which goes to the Catch.
+			Dim minVersion As Integer = Integer.Parse(a_args(1).Value.Replace("..", "|").Split("|"c)(0))
+			Dim maxVersion As Integer = Integer.Parse(a_args(1).Value.Replace("..", "|").Split("|"c)(1))
+			If (a_args(0).IntValue < minVersion) Or (a_args(0).IntValue > maxVersion) Then
 				Dim localizedText As New JALDETO.GUI.CJaldetoPrivateGUITranslator(a_env, "PrFunc_ha45de01", False)
 				localizedText.RunTranslation(a_env.Language)
 				a_env.ShowMessage(localizedText.GetEntry("msg_InvalidVersion"), localizedText.GetEntry("cap_InvalidVersion"), MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
@@ -128,21 +128,21 @@ Public Class Cha45de01_FunctionCalls
 	End Function
 
        Public Shared Function DeviceValidation(ByVal a_args() As IFunctionArgument, ByVal a_env As IAppEnvironment) As Boolean
-           Dim blnTmp As Boolean = True
+           Dim deviceIsValid As Boolean = True
            Dim localizedText As New JALDETO.GUI.CJaldetoPrivateGUITranslator(a_env, "PrFunc_ha45de01", False)
            localizedText.RunTranslation(a_env.Language)
 
            ' Any value other than its default fails the check.
            If Not a_args(0).Value = a_args(0).DefaultValue Then
 
-               blnTmp = False
+               deviceIsValid = False
                ' A zero in a_args(1) selects the manufacturer texts. Any other value selects the
                ' device type texts.
-               Dim capEntry As String = CType(IIf(a_args(1).IntValue = 0, "cap_InvalidManufacturer", "cap_InvalidDeviceType"), String)
-               Dim mesEntry As String = CType(IIf(a_args(1).IntValue = 0, "msg_InvalidManufacturer", "msg_InvalidDeviceType"), String)
+               Dim capEntry As String = IIf(a_args(1).IntValue = 0, "cap_InvalidManufacturer", "cap_InvalidDeviceType")
+               Dim mesEntry As String = IIf(a_args(1).IntValue = 0, "msg_InvalidManufacturer", "msg_InvalidDeviceType")
                a_env.ShowMessage(localizedText.GetEntry(mesEntry), localizedText.GetEntry(capEntry), MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1)
 
            End If
-           Return blnTmp
+           Return deviceIsValid
        End Function
    End Class

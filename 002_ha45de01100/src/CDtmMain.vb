@@ -33,11 +33,11 @@ Public Class CDtmMain
     Private Shared Function GetInstallationPath() As String
         ' CodeBase is a file URI, so it is parsed first and LocalPath turns it into a plain path.
         ' GetDirectoryName then drops the assembly file name.
-        Dim sUrl As New Uri( _
+        Dim oUrl As New Uri( _
                        System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Assembly.CodeBase _
                            )
 
-        Return System.IO.Path.GetDirectoryName(sUrl.LocalPath)
+        Return System.IO.Path.GetDirectoryName(oUrl.LocalPath)
     End Function
 
 #End Region

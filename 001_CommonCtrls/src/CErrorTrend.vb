@@ -425,9 +425,9 @@ Public Class CErrorTrend
 #Region "Events"
     Private Sub Chart1_PaintPlotArea(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Chart1.PaintPlotArea
         Dim l_NoOfYValuesToDisplay As Integer = NO_OF_VISIBLE_VALUES_DEFAULT
-        Dim l_FontHeight As Drawing.Size = Chart1.ChartArea.PlotArea.Size
+        Dim l_PlotAreaSize As Drawing.Size = Chart1.ChartArea.PlotArea.Size
         Dim l_NoOfXValuesToDisplay As Integer
-        If l_FontHeight.Height > 0 Then
+        If l_PlotAreaSize.Height > 0 Then
             ' The number of rows that fit is the plot height divided by 20, e.g. 300 pixels give
             ' 15 rows.
             l_NoOfXValuesToDisplay = CInt(Chart1.ChartArea.PlotArea.Size.Height / l_NoOfYValuesToDisplay)

@@ -151,10 +151,10 @@ Public Class CFadingControlElement
 
         ' Pfeile
         m_ArrowFadeIn = New Bitmap(20, 20)
-        Dim l_FactionFadeInGraphics As Graphics = Graphics.FromImage(m_ArrowFadeIn)
+        Dim l_ArrowFadeInGraphics As Graphics = Graphics.FromImage(m_ArrowFadeIn)
 
         Dim l_BmpTuning As Bitmap = New Bitmap(20, 20)
-        Dim l_FactionTuningGraphics As Graphics = Graphics.FromImage(l_BmpTuning)
+        Dim l_TuningGraphics As Graphics = Graphics.FromImage(l_BmpTuning)
 
         'Farbe ist im Original schwarz
         'das Bild färben in Abhängikeit von forecolor
@@ -171,11 +171,11 @@ Public Class CFadingControlElement
         Next
 
         'Das Bild rotieren
-        l_FactionTuningGraphics.RotateTransform(-45)
-        l_FactionTuningGraphics.DrawImage(l_Arrows, New Point(-6, 2))
-        l_FactionTuningGraphics.DrawImage(l_Arrows, New Point(-10, 6))
+        l_TuningGraphics.RotateTransform(-45)
+        l_TuningGraphics.DrawImage(l_Arrows, New Point(-6, 2))
+        l_TuningGraphics.DrawImage(l_Arrows, New Point(-10, 6))
 
-        l_FactionFadeInGraphics.DrawImage(l_BmpTuning, New Point(0, 0))
+        l_ArrowFadeInGraphics.DrawImage(l_BmpTuning, New Point(0, 0))
 
         m_ArrowFadeOut = New Bitmap(20, 20)
         Dim l_ArrowFadeOutGraphics As Graphics = Graphics.FromImage(m_ArrowFadeOut)

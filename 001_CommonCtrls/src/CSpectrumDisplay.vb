@@ -153,7 +153,7 @@ Public Class CSpectrumDisplay
         CreateNewSeries()
 
         ' Add empty data to the spectrum series (X = 0..127, Y = 0)
-        For idx As Integer = 0 To 127
+        For idx As Integer = 0 To INITIAL_NO_OF_ITEMS - 1
             m_SpectrumSeries.X.Add(idx)
             m_SpectrumSeries.Y.Add(0)
         Next
@@ -500,8 +500,8 @@ Public Class CSpectrumDisplay
         m_DrawSpectrumRunning = False
     End Sub
     Private Function GetTriangleSouth(ByVal a_color As Color, ByVal a_size As Integer) As Image
-        Dim mySpectrumLineBMP As Bitmap = New Bitmap(a_size, a_size)
-        Dim grGraphics As Graphics = Graphics.FromImage(mySpectrumLineBMP)
+        Dim myTriangleBMP As Bitmap = New Bitmap(a_size, a_size)
+        Dim grGraphics As Graphics = Graphics.FromImage(myTriangleBMP)
         Dim SolidBrush As New SolidBrush(a_color)
         ' For size 9, the apex is at (4.5 rounded to 4, 8), which gives a downward triangle of
         ' (0,0), (8,0), (4,8).
@@ -511,11 +511,11 @@ Public Class CSpectrumDisplay
         grGraphics.FillPolygon(SolidBrush, pts)
         grGraphics.Dispose()
         SolidBrush.Dispose()
-        Return mySpectrumLineBMP
+        Return myTriangleBMP
     End Function
     Private Function GetTriangleEast(ByVal a_color As Color, ByVal a_size As Integer) As Image
-        Dim mySpectrumLineBMP As Bitmap = New Bitmap(a_size, a_size)
-        Dim grGraphics As Graphics = Graphics.FromImage(mySpectrumLineBMP)
+        Dim myTriangleBMP As Bitmap = New Bitmap(a_size, a_size)
+        Dim grGraphics As Graphics = Graphics.FromImage(myTriangleBMP)
         Dim SolidBrush As New SolidBrush(a_color)
         ' For size 9, this gives (0,0), (8,4), (0,8), a triangle pointing right toward the plot.
         Dim pts() As Point = {New Point(0, 0), _
@@ -524,7 +524,7 @@ Public Class CSpectrumDisplay
         grGraphics.FillPolygon(SolidBrush, pts)
         grGraphics.Dispose()
         SolidBrush.Dispose()
-        Return mySpectrumLineBMP
+        Return myTriangleBMP
     End Function
 
     ''' <summary>
@@ -537,11 +537,11 @@ Public Class CSpectrumDisplay
     Private Function GetDistanceScale(ByVal a_SpectrumData As TSpectrumData, ByVal a_Idx As Double) As Double
         Dim Dist As Double
         Dim tmp As Double
-        Dim VCOSpanFreq As Double
+        Dim VCOCenterFreq As Double
         With a_SpectrumData
-            VCOSpanFreq = (.vcoStartFreq + .vcoStopFreq) / 2
+            VCOCenterFreq = (.vcoStartFreq + .vcoStopFreq) / 2
             Dist = (.vcoScaleFact * a_Idx - .CorrOffset) * .CorrFactor
-            tmp = (.CelerityOfLight / (1.7 * .PipeDiameter * VCOSpanFreq * 1E+09))
+            tmp = (.CelerityOfLight / (1.7 * .PipeDiameter * VCOCenterFreq * 1E+09))
             tmp = tmp * tmp
             ' When the ratio is 1 or more, the argument is zero or negative and Sqrt returns 0 or
             ' NaN. A PipeDiameter of 0 gives an infinite ratio and NaN.
@@ -558,17 +558,15 @@ Public Class CSpectrumDisplay
     ''' </summary>
     Private Function GetIndexByDistance(ByVal a_SpectrumData As TSpectrumData, ByVal a_DistanceValue As Double) As Double
         Dim Dist As Double
-        Dim tmp As Double
-        Dim VCOSpanFreq As Double
+        Dim VCOCenterFreq As Double
         Dist = a_DistanceValue
         With a_SpectrumData
-            VCOSpanFreq = (.vcoStartFreq + .vcoStopFreq) / 2
+            VCOCenterFreq = (.vcoStartFreq + .vcoStopFreq) / 2
             Dist = Dist - .FloatOffset - .ReferenceOffset
-            Dist = Dist / Math.Sqrt(1 - (.CelerityOfLight / (1.7 * .PipeDiameter * VCOSpanFreq * 1.0E+09)) * (.CelerityOfLight / (1.7 * .PipeDiameter * VCOSpanFreq * 1.0E+9)))
+            Dist = Dist / Math.Sqrt(1 - (.CelerityOfLight / (1.7 * .PipeDiameter * VCOCenterFreq * 1.0E+09)) * (.CelerityOfLight / (1.7 * .PipeDiameter * VCOCenterFreq * 1.0E+9)))
             Dist = ((Dist / .CorrFactor) + .CorrOffset) / .vcoScaleFact
         End With
-        tmp = Dist
-        Return tmp
+        Return Dist
     End Function
 
     Public Sub ResetScale()
@@ -705,7 +703,7 @@ Public Class CSpectrumDisplay
     ''' Wird ausgelöst, wenn die Größe des UserControls geändert wird.
     ''' Setzt die Einstellungen neu.
     ''' </summary>
-    Private Sub CSpectrumDisplayOpt_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
+    Private Sub CSpectrumDisplay_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
         ' Labels are attached by pixel coordinates, so they must be recomputed when the size
         ' changes.
         DrawSpectrum(Nothing)

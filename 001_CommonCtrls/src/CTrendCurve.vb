@@ -569,7 +569,7 @@ Public Class CTrendCurve
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property YAxisTExtAlignment() As StringAlignment
+    Public Property YAxisTextAlignment() As StringAlignment
         Get
             Return Chart1.ChartArea.AxisY.Alignment
         End Get
@@ -723,7 +723,7 @@ Public Class CTrendCurve
                     ' Matched by label text; if two series share a label, the last match in
                     ' m_ChartSeries sets the text.
                     If m_ChartSeries(i).Label = series.Label Then
-                        e.TooltipText = series.Label + "" + Chr(13) + Chr(10) _
+                        e.TooltipText = series.Label + Chr(13) + Chr(10) _
                             + ToolTipTimestampLabel + ": " + Chr(9) _
                             + Chart1.ChartArea.AxisX.ValueLabels(CDbl(index)).Text + Chr(13) + Chr(10) _
                         + ToolTipValueLabel + ": " + Chr(9) + Chr(9) _
